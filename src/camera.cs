@@ -36,6 +36,14 @@ namespace XNA_DEMO_19
             _zoom = 1f;
             _rotation = 0f;
         }
+        /// <summary>
+        /// Centres the view on focalpoint, clamped so the view stays within (0, 0) to bounds.
+        /// </summary>
+        public void setfocalpoint(Vector2 focalpoint, Vector2 bounds)
+        {
+            position = Vector2.Clamp(focalpoint - new Vector2(_Width / 2f, _Height / 2f), Vector2.Zero,
+                bounds - new Vector2(_Width, _Height));
+        }
         public void update()
         {
             // The translation comes first, so rotation and scale pivot on the point at position.
