@@ -11,7 +11,7 @@ namespace XNA_DEMO_19
     public class Game : Microsoft.Xna.Framework.Game
     {
         private GraphicsDeviceManager graphics;
-        private SpriteBatch SpriteBatch;
+        private SpriteBatch spriteBatch;
 		private Texture2D texture;
         private rotated directed;
         private camera cam;
@@ -32,7 +32,7 @@ namespace XNA_DEMO_19
         protected override void LoadContent()
         {
             // Create a new SpriteBatch, which can be used to draw textures.
-            SpriteBatch = new SpriteBatch(GraphicsDevice);
+            spriteBatch = new SpriteBatch(GraphicsDevice);
             // The camera is made here because it needs the graphics device's viewport.
             cam = new camera(graphics.GraphicsDevice.Viewport);
             texture = Content.Load<Texture2D>(@"xnb\rocket");
@@ -100,10 +100,10 @@ namespace XNA_DEMO_19
         protected override void Draw(GameTime gameTime)
         {
             // Immediate sorting draws in call order, so the rocket lands on top of the background.
-            SpriteBatch.Begin(SpriteSortMode.Immediate, BlendState.AlphaBlend, null, null, null, null, cam.viewmatrix);
-            SpriteBatch.Draw(back, new Vector2(0, 0), Color.White);
-            directed.Draw(SpriteBatch);
-            SpriteBatch.End();
+            spriteBatch.Begin(SpriteSortMode.Immediate, BlendState.AlphaBlend, null, null, null, null, cam.viewmatrix);
+            spriteBatch.Draw(back, new Vector2(0, 0), Color.White);
+            directed.Draw(spriteBatch);
+            spriteBatch.End();
             base.Draw(gameTime);
         }
     }
