@@ -37,7 +37,7 @@ namespace XNA_DEMO_19
             cam = new camera(graphics.GraphicsDevice.Viewport);
             texture = Content.Load<Texture2D>(@"xnb\rocket");
             back = Content.Load<Texture2D>(@"xnb\star");
-            directed = new rotated(texture, 1f, new Vector2(50, 50), new Vector2(0, 0), 0, 1f);
+            directed = new rotated(texture, 1f, new Vector2(50, 50), Vector2.Zero, 0, 1f);
             base.LoadContent();
         }
 
@@ -90,7 +90,7 @@ namespace XNA_DEMO_19
 
             directed.Update(gameTime);
             // With an 800x480 buffer this passes 1200 + texture width and 720 + texture height.
-            cam.setfocalpoint(new Vector2(directed._Position.X, directed._Position.Y), new Vector2((float)(graphics.PreferredBackBufferWidth * 1.5 + texture.Width), (float)(graphics.PreferredBackBufferHeight * 1.5 + texture.Height)));
+            cam.setfocalpoint(directed._Position, new Vector2(graphics.PreferredBackBufferWidth * 1.5f + texture.Width, graphics.PreferredBackBufferHeight * 1.5f + texture.Height));
             // This runs after the focal point is set, so the matrix uses this frame's position.
             cam.update();
             
@@ -101,7 +101,7 @@ namespace XNA_DEMO_19
         {
             // Immediate sorting draws in call order, so the rocket lands on top of the background.
             spriteBatch.Begin(SpriteSortMode.Immediate, BlendState.AlphaBlend, null, null, null, null, cam.viewmatrix);
-            spriteBatch.Draw(back, new Vector2(0, 0), Color.White);
+            spriteBatch.Draw(back, Vector2.Zero, Color.White);
             directed.Draw(spriteBatch);
             spriteBatch.End();
             base.Draw(gameTime);
